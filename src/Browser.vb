@@ -9,10 +9,8 @@ Public Class Browser
     Private Sub Browser_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' read FileTemp from command line
         Console.WriteLine("Command: " + Command())
-        ' Only the first space-separated word is used, so the temp file path cannot contain
-        ' spaces.
-        Dim cArgs() As String = Split(Command, " ")
-        strFileIn = cArgs(0)
+        ' Only the first argument is used; a path that holds spaces is given quoted.
+        strFileIn = My.Application.CommandLineArgs(0)
         ' read from temp file
         Dim reader As System.IO.StreamReader = My.Computer.FileSystem.OpenTextFileReader(strFileIn, System.Text.Encoding.UTF8)
         ' The temp file's lines must be in this order: URL, output file, trap text, debug flag.
@@ -46,9 +44,7 @@ Public Class Browser
         End If
         ' check to see if trap condition in html
         strCheck = strPage.ToLower()
-        ' The page is lowercased but the trap text is not, so the trap text must be written in
-        ' lowercase to match.
-        If strCheck.IndexOf(strTrapOn) >= 0 Then
+        If strCheck.IndexOf(strTrapOn.ToLower()) >= 0 Then
             ' write out the html
             My.Computer.FileSystem.WriteAllText(strFileOut, strPage, False)
             ' Closing the main form ends the application.
@@ -57,7 +53,7 @@ Public Class Browser
             ' check to see if trap condition in text
             strPage = wb.Document.Body.InnerText
             strCheck = strPage.ToLower()
-            If strCheck.IndexOf(strTrapOn) >= 0 Then
+            If strCheck.IndexOf(strTrapOn.ToLower()) >= 0 Then
                 ' write out the text
                 My.Computer.FileSystem.WriteAllText(strFileOut, strPage, False)
                 Close()
